@@ -1,0 +1,10 @@
+Public Class NativeConstants
+    ''' <summary>
+    ''' Window class style 0x20000, adds a drop shadow.
+    ''' </summary>
+    Public Const CS_DROPSHADOW As Integer = 131072
+    ''' <summary>
+    ''' Message 0x85, sent to paint the non-client frame.
+    ''' </summary>
+    Public Const WM_NCPAINT As Integer = 133
+End Class

@@ -1,0 +1,17 @@
+Public Class ThisInstaller
+
+    Public Shared CurrentTask As InstallTask
+    Public Shared Event UpdateViewContoller()
+    Public Shared Event GoNextView()
+
+    Public Shared Event InstallFinished()
+    Public Shared Sub Raise_GoNextView()
+        RaiseEvent GoNextView()
+    End Sub
+    Public Shared Sub Raise_InstallFinished()
+        RaiseEvent InstallFinished()
+    End Sub
+    Public Shared Sub Raise_UpdateViewController()
+        RaiseEvent UpdateViewContoller()
+    End Sub
+End Class

@@ -25,7 +25,7 @@ Public Class Installer
             P.EnableRaisingEvents = True
             ' Exited fires on a thread-pool thread, so OnFinished handlers run off the UI thread.
             AddHandler P.Exited, AddressOf OnExitProcess
-            Log.Write("Install Setup: " & Filename.FullName)
+            Log.Add("Install Setup: " & Filename.FullName)
             P.Start()
             Return True
         Else

@@ -57,7 +57,7 @@ Public Class TFileDownloader
     ' We can check point to webserverexe. see else for new webserver
     Private Function CheckURL_old() As Boolean
         Try
-            Log.a("Start Download - Check FileSize")
+            Log.Add("Start Download - Check FileSize")
             ' Try to create the request
             Dim req = CType(WebRequest.Create(Me.downloadUri), HttpWebRequest)
             req.Method = "HEAD"
@@ -81,7 +81,7 @@ Public Class TFileDownloader
             End Using
 
         Catch ex As Exception
-            Log.a("Error on checkURL: " & ex.Message)
+            Log.Add("Error on checkURL: " & ex.Message)
             RaiseEvent OnDownloadComplete(Me, New DownloadFinishEvent(True, ex.Message))
             Return False
         End Try
@@ -91,7 +91,7 @@ Public Class TFileDownloader
 
     Private Function CheckURL() As Boolean
         Try
-            Log.a("Start Download - Check FileSize via GET")
+            Log.Add("Start Download - Check FileSize via GET")
             ' Try to create the request
             Dim req = CType(WebRequest.Create(Me.downloadUri), HttpWebRequest)
             req.Method = "GET"
@@ -126,7 +126,7 @@ Public Class TFileDownloader
             End Using
 
         Catch ex As Exception
-            Log.a("Error on checkURL: " & ex.Message)
+            Log.Add("Error on checkURL: " & ex.Message)
             RaiseEvent OnDownloadComplete(Me, New DownloadFinishEvent(True, ex.Message))
             Return False
         End Try
@@ -144,7 +144,7 @@ Public Class TFileDownloader
     ''' Runs on the context thread via Post. DownloadedSize is kept, so the new thread resumes.
     ''' </summary>
     Private Sub Retry()
-        Log.a("Retry - after 5sek...")
+        Log.Add("Retry - after 5sek...")
         Thread.Sleep(100)
 
         RaiseEvent OnProgress(Me, DownloadedSize, file_size)
@@ -152,7 +152,7 @@ Public Class TFileDownloader
     End Sub
 
     Private Sub DownloadFile(syncObj As Object)
-        Log.a("Download...")
+        Log.Add("Download...")
         Dim syncContext = CType(syncObj, SynchronizationContext)
 
         Dim response As System.Net.HttpWebResponse = Nothing
@@ -169,7 +169,7 @@ Public Class TFileDownloader
             req.Credentials = CredentialCache.DefaultNetworkCredentials
             req.Proxy = Nothing
             If Me.DownloadedSize > 0 Then
-                Log.a("Try to restart on: " & Me.DownloadedSize)
+                Log.Add("Try to restart on: " & Me.DownloadedSize)
             End If
             ' At offset 0 this requests the whole file. Otherwise it requests from the first
             ' missing byte.
@@ -216,18 +216,18 @@ Public Class TFileDownloader
                 ' The stream ended before the expected size, so resume on a new connection.
                 If Length = 0 Then
                     doRetry = True 'didn't finished but no more bytes left
-                    Log.a("Bytes Read = 0..")
+                    Log.Add("Bytes Read = 0..")
                     Exit Try
                 End If
 
             Loop While Not Me.DoCancle
 
-            Log.a("Was Canceled")
+            Log.Add("Was Canceled")
 
         Catch ex As Exception
             ' Any failure retries. There is no attempt limit.
             doRetry = True ' try it again
-            Log.a("Download-Error: " & ex.Message)
+            Log.Add("Download-Error: " & ex.Message)
         Finally
             'Close Streams
             If responseStream IsNot Nothing Then
@@ -263,7 +263,7 @@ Public Class TFileDownloader
         ' Runs after Finally has closed the file stream, so the delete is not blocked by an open
         ' handle.
         If DoCancle Then
-            Log.a("Delete file after cancel...")
+            Log.Add("Delete file after cancel...")
             Me.TargetFile.Refresh()
             If Me.TargetFile.Exists Then
                 Me.TargetFile.Delete()

@@ -24,7 +24,7 @@ Partial Class vInstallPath
     Private Sub InitializeComponent()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.edPath = New System.Windows.Forms.TextBox()
-        Me.SN_Button1 = New Installer.SN_Button()
+        Me.SN_Button1 = New Global.Installer.SN_Button()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Panel1 = New System.Windows.Forms.Panel()

@@ -25,7 +25,7 @@ Partial Class vProgress
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.RoundGauge1 = New Installer.RoundGauge()
+        Me.RoundGauge1 = New Global.Installer.RoundGauge()
         Me.SuspendLayout()
         '
         'Label1

@@ -1,0 +1,52 @@
+Public Class DownloadTests
+
+    Private Shared Function Files(ParamArray Names As String()) As List(Of DownloadFileInfo)
+        Return Names.Select(Function(n) New DownloadFileInfo With {.Name = n, .Link = Server & n}).ToList()
+    End Function
+
+    <Fact>
+    Public Sub DownloadsEachFileUnderItsLinkName()
+        Dim Target = NewDir()
+        Dim Manager As New TDownloadManager
+        Dim Finished = False, LastPercent = 0
+        AddHandler Manager.OnDownloadFinished, Sub(s) Finished = True
+        AddHandler Manager.OnProgress, Sub(s, f, p) LastPercent = p
+        Manager.StartDownload(Files("App_4.2.0.exe", "Sample.library"), Target)
+        WaitFor(Function() Finished)
+
+        Assert.Equal({"App_4.2.0.exe", "Sample.library"}, Manager.DownloadedFiles.Select(Function(f) f.Name))
+        For Each f In Manager.DownloadedFiles
+            Assert.Equal(File.ReadAllBytes(Path.Combine(Out, "server", f.Name)), File.ReadAllBytes(f.FullName))
+        Next
+        Assert.InRange(LastPercent, 1, 100)
+        Assert.EndsWith("MB/s", Manager.SpeedString)
+    End Sub
+
+    <Fact>
+    Public Sub AnUnreachableLinkEndsInOnError()
+        Dim Manager As New TDownloadManager
+        Dim Message As String = Nothing
+        AddHandler Manager.OnError, Sub(s, m) Message = m
+        Manager.StartDownload(New List(Of DownloadFileInfo) From {New DownloadFileInfo With {.Name = "x", .Link = "http://127.0.0.1:1/x.exe"}}, NewDir())
+        WaitFor(Function() Message IsNot Nothing)
+        Assert.Empty(Manager.DownloadedFiles)
+    End Sub
+
+    <Fact>
+    Public Sub Job8_CancelStopsTheDownloadAndDeletesThePartialFile()
+        Dim Target = NewDir()
+        Dim Manager As New TDownloadManager
+        Dim Finished = False
+        AddHandler Manager.OnDownloadFinished, Sub(s) Finished = True
+        Manager.StartDownload(Files("App_4.2.0.exe"), Target)
+        Dim PartFile = Path.Combine(Target.FullName, "App_4.2.0.exe")
+        WaitFor(Function() File.Exists(PartFile))
+
+        Manager.CancelDownload()
+        WaitFor(Function() Not File.Exists(PartFile))
+        Threading.Thread.Sleep(3000)
+        Assert.False(Finished)
+        Assert.Empty(Manager.DownloadedFiles)
+    End Sub
+
+End Class

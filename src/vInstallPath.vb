@@ -41,6 +41,7 @@ Public Class vInstallPath
 
 
             End If
+            ThisInstaller.Raise_UpdateViewController()
         End If
 
     End Sub

@@ -1,0 +1,71 @@
+Imports System.Reflection
+
+Public Class WindowTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemovePackages()
+    End Sub
+
+    Private Shared Function Page(Window As Form) As baseView
+        Return Window.Controls.OfType(Of baseView)().Single()
+    End Function
+
+    ''' <summary>Clicks the window's button that shows Text, as a person does.</summary>
+    Private Shared Sub Click(Window As Form, Text As String)
+        Dim Button = Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = Text)
+        Assert.True(Button.Enabled)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Button, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub Job1_OpensOnTheFolderPage_AndAFailedInstallLeadsToTheErrorPage()
+        Dim Task = NewTask("")
+        Using Window As New MainForm
+            Window.Show()
+            Application.DoEvents()
+            Assert.IsType(Of vInstallPath)(Page(Window))
+            Assert.Contains(Task.InstallPath.FullName, Page(Window).Controls.OfType(Of TextBox)().Single().Text)
+
+            Click(Window, "INSTALL DEMO")
+            Assert.IsType(Of vProgress)(Page(Window))
+            WaitFor(Function() TypeOf Page(Window) Is vErrorPage)
+            Assert.Contains(Page(Window).Controls.OfType(Of Label)(), Function(l) l.Text = Task.ErrorMessage)
+
+            Click(Window, "Next")
+            Assert.False(Window.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job3_AFinishedInstallLeadsToTheFinishPage()
+        Dim Task = NewTask(Nothing, "App_4.2.0.exe")
+        Using Window As New MainForm
+            Window.Show()
+            Application.DoEvents()
+            Click(Window, "INSTALL DEMO")
+            WaitFor(Function() TypeOf Page(Window) Is vFinish)
+            Assert.False(Page(Window).Controls("PanelRestart").Visible)
+            Window.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job8_ClosingTheWindowCancelsTheDownload()
+        Dim Task = NewTask(Pack(4, 2, "2026-10-01", "App_4.2.0.exe", 0, 0, 0))
+        Using Window As New MainForm
+            Window.Show()
+            Application.DoEvents()
+            Click(Window, "INSTALL DEMO")
+            WaitFor(Function() Task.Step_Text = "Download Depence")
+            Window.Close()
+            Assert.True(Task.DoCancel)
+            WaitFor(Function() Task.Finished)
+            Assert.True(Task.FinishedWithError)
+            Assert.False(File.Exists(Path.Combine(Task.InstallPath.FullName, "App_4.2.0.exe")))
+            Dim Later = Now.AddSeconds(0.5) ' the progress page sees the end and stops its timer
+            WaitFor(Function() Now > Later)
+        End Using
+    End Sub
+
+End Class

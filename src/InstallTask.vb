@@ -369,7 +369,7 @@ Public Class InstallTask
 
                 If (PublisVersion IsNot Nothing) Then
                     LatestInstall = PublisVersion
-                    If (BetaVersion IsNot Nothing AndAlso BetaVersion.UpdateV <= PublisVersion.UpdateV AndAlso BetaVersion.BetaV > PublisVersion.BetaV) Then
+                    If (BetaVersion IsNot Nothing AndAlso BetaVersion.UpdateV >= PublisVersion.UpdateV AndAlso BetaVersion.BetaV > PublisVersion.BetaV) Then
                         LatestInstall = BetaVersion
                     End If
                 End If

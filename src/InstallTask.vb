@@ -260,7 +260,7 @@ Public Class InstallTask
 
             If (PublisVersion IsNot Nothing) Then
                 LatestUpdate = PublisVersion
-                If (BetaVersion IsNot Nothing AndAlso IsNewer(BetaVersion.UpdateV, BetaVersion.BetaV, PublisVersion.UpdateV, PublisVersion.BetaV, PublisVersion.BuildDate, CurrentBuildDate)) Then
+                If (BetaVersion IsNot Nothing AndAlso IsNewer(BetaVersion.UpdateV, BetaVersion.BetaV, PublisVersion.UpdateV, PublisVersion.BetaV, BetaVersion.BuildDate, PublisVersion.BuildDate)) Then
                     LatestUpdate = BetaVersion
                 End If
             End If

@@ -29,7 +29,17 @@ Public Class TDownloadManager
     End Sub
 
     Public Sub CancelDownload()
-        If Downloader IsNot Nothing Then Downloader.CancelDownload()
+        If Downloader Is Nothing Then Return
+        Downloader.CancelDownload()
+
+        ' The downloader deletes the partial file when its thread stops; the program may end right
+        ' after this, so wait a little for it.
+        Dim Watch = Stopwatch.StartNew()
+        CurrentFile.Refresh()
+        Do While CurrentFile.Exists AndAlso Watch.Elapsed.TotalSeconds < 10
+            Threading.Thread.Sleep(50)
+            CurrentFile.Refresh()
+        Loop
     End Sub
 
     Private Sub StartNext()
@@ -51,7 +61,8 @@ Public Class TDownloadManager
 
     Private Sub OnFileProgress(Sender As Object, BytesDownloaded As Long, TotalBytes As Long)
         Dim Seconds = SpeedWatch.Elapsed.TotalSeconds
-        If Seconds > 0 Then SpeedString = String.Format("{0:0.0} MB/s", BytesDownloaded / Seconds / (1024 * 1024))
+        Dim KBPerSecond = If(Seconds > 0, BytesDownloaded / Seconds / 1024, 0)
+        SpeedString = If(KBPerSecond < 1024, String.Format("{0:0.0} KB/s", KBPerSecond), String.Format("{0:0.0} MB/s", KBPerSecond / 1024))
 
         Dim FilePart As Double = If(TotalBytes > 0, BytesDownloaded / TotalBytes, 0)
         RaiseEvent OnProgress(Me, Files(CurrentIndex), CInt((CurrentIndex + FilePart) / Files.Count * 100))

@@ -19,7 +19,7 @@ Public Class DownloadTests
             Assert.Equal(File.ReadAllBytes(Path.Combine(Out, "server", f.Name)), File.ReadAllBytes(f.FullName))
         Next
         Assert.InRange(LastPercent, 1, 100)
-        Assert.EndsWith("MB/s", Manager.SpeedString)
+        Assert.EndsWith("KB/s", Manager.SpeedString)
     End Sub
 
     <Fact>

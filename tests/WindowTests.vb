@@ -12,7 +12,7 @@ Public Class WindowTests
     End Function
 
     ''' <summary>Clicks the window's button that shows Text, as a person does.</summary>
-    Private Shared Sub Click(Window As Form, Text As String)
+    Private Shared Sub Click(Window As Control, Text As String)
         Dim Button = Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = Text)
         Assert.True(Button.Enabled)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Button, {EventArgs.Empty})
@@ -34,6 +34,35 @@ Public Class WindowTests
 
             Click(Window, "Next")
             Assert.False(Window.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job2_TheFolderChosenInTheDialogBecomesTheInstallPath()
+        Dim Task = NewTask("")
+        Dim Before = Task.InstallPath
+        Using Window As New MainForm
+            Window.Show()
+            Application.DoEvents()
+            Dim Install = Page(Window)
+            Install.CanGoNext = False
+            ThisInstaller.Raise_UpdateViewController()
+            Assert.False(Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = "INSTALL DEMO").Enabled)
+
+            ' the folder dialog opens on the task's folder; OK chooses it
+            Dim Accept As New Timer With {.Interval = 300}
+            AddHandler Accept.Tick, Sub()
+                                        Accept.Stop()
+                                        Dim Dialog = Application.OpenForms.OfType(Of Form)().Single(Function(f) f IsNot Window)
+                                        Dialog.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                    End Sub
+            Accept.Start()
+            Click(Install, "...")
+
+            Assert.NotSame(Before, Task.InstallPath)
+            Assert.Equal(Before.FullName, Task.InstallPath.FullName)
+            Assert.True(Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = "INSTALL DEMO").Enabled)
+            Window.Close()
         End Using
     End Sub
 

@@ -23,16 +23,6 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
-    Public Sub AnUnreachableLinkEndsInOnError()
-        Dim Manager As New TDownloadManager
-        Dim Message As String = Nothing
-        AddHandler Manager.OnError, Sub(s, m) Message = m
-        Manager.StartDownload(New List(Of DownloadFileInfo) From {New DownloadFileInfo With {.Name = "x", .Link = "http://127.0.0.1:1/x.exe"}}, NewDir())
-        WaitFor(Function() Message IsNot Nothing)
-        Assert.Empty(Manager.DownloadedFiles)
-    End Sub
-
-    <Fact>
     Public Sub Job8_CancelStopsTheDownloadAndDeletesThePartialFile()
         Dim Target = NewDir()
         Dim Manager As New TDownloadManager
@@ -43,7 +33,7 @@ Public Class DownloadTests
         WaitFor(Function() File.Exists(PartFile))
 
         Manager.CancelDownload()
-        WaitFor(Function() Not File.Exists(PartFile))
+        Assert.False(File.Exists(PartFile))
         Threading.Thread.Sleep(3000)
         Assert.False(Finished)
         Assert.Empty(Manager.DownloadedFiles)

@@ -8,6 +8,7 @@ Public Module Fixture
 
     Public ReadOnly Out As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "out"))
     Public Const Server As String = "http://127.0.0.1:8765/"
+    Private ReadOnly Local As String = Path.Combine(Application.StartupPath, "install_packages")
 
     Public Function NewDir() As DirectoryInfo
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "installer-tests", Path.GetRandomFileName()))
@@ -21,7 +22,6 @@ Public Module Fixture
     Public Function NewTask(List As String, ParamArray Packages As String()) As InstallTask
         Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("Software\Rentelin\Depence4", False)
         RemovePackages()
-        Dim Local = Path.Combine(Application.StartupPath, "install_packages")
         For Each Name In Packages
             Directory.CreateDirectory(Local)
             File.Copy(Path.Combine(Out, "server", Name), Path.Combine(Local, Name))
@@ -36,9 +36,8 @@ Public Module Fixture
         Return NewTask(New String() {})
     End Function
 
-''' <summary>Takes away what a test left beside the program (the test host).</summary>
+    ''' <summary>Takes away what a test left beside the program (the test host).</summary>
     Public Sub RemovePackages()
-        Dim Local = Path.Combine(Application.StartupPath, "install_packages")
         If Directory.Exists(Local) Then Directory.Delete(Local, True)
         For Each SetupLog In Directory.GetFiles(Application.StartupPath, "PackageLogFile_*.log")
             File.Delete(SetupLog)

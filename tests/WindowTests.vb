@@ -11,11 +11,14 @@ Public Class WindowTests
         Return Window.Controls.OfType(Of baseView)().Single()
     End Function
 
+    Private Shared Function Button(Window As Control, Text As String) As SN_Button
+        Return Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = Text)
+    End Function
+
     ''' <summary>Clicks the window's button that shows Text, as a person does.</summary>
     Private Shared Sub Click(Window As Control, Text As String)
-        Dim Button = Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = Text)
-        Assert.True(Button.Enabled)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Button, {EventArgs.Empty})
+        Assert.True(Button(Window, Text).Enabled)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Button(Window, Text), {EventArgs.Empty})
     End Sub
 
     <Fact>
@@ -47,7 +50,7 @@ Public Class WindowTests
             Dim Install = Page(Window)
             Install.CanGoNext = False
             ThisInstaller.Raise_UpdateViewController()
-            Assert.False(Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = "INSTALL DEMO").Enabled)
+            Assert.False(Button(Window, "INSTALL DEMO").Enabled)
 
             ' the folder dialog opens on the task's folder; OK chooses it
             Dim Accept As New Timer With {.Interval = 300}
@@ -61,7 +64,7 @@ Public Class WindowTests
 
             Assert.NotSame(Before, Task.InstallPath)
             Assert.Equal(Before.FullName, Task.InstallPath.FullName)
-            Assert.True(Window.Controls.OfType(Of SN_Button)().Single(Function(b) b.ButtonText = "INSTALL DEMO").Enabled)
+            Assert.True(Button(Window, "INSTALL DEMO").Enabled)
             Window.Close()
         End Using
     End Sub

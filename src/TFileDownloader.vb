@@ -142,8 +142,10 @@ Public Class TFileDownloader
 
     ''' <summary>
     ''' Runs on the context thread via Post. DownloadedSize is kept, so the new thread resumes.
+    ''' A cancel during the failed attempt or the wait before this ends the download here.
     ''' </summary>
     Private Sub Retry()
+        If DoCancle Then Exit Sub
         Log.Add("Retry - after 5sek...")
         Thread.Sleep(100)
 
@@ -184,12 +186,13 @@ Public Class TFileDownloader
             Dim Length As Integer = 0
 
             Me.TargetFile.Refresh()
-            ' Appending needs a prior partial file. CreateNew throws if the file already exists.
+            ' Appending needs a prior partial file. Otherwise the file starts empty, and a file
+            ' left without data by an earlier attempt or run is overwritten.
             If Me.TargetFile.Exists And Me.DownloadedSize > 0 Then
                 targetStream = New FileStream(TargetFile.FullName, FileMode.Open, FileAccess.Write)
                 targetStream.Seek(targetStream.Length, SeekOrigin.Begin)
             Else
-                targetStream = New FileStream(TargetFile.FullName, FileMode.CreateNew, FileAccess.Write)
+                targetStream = New FileStream(TargetFile.FullName, FileMode.Create, FileAccess.Write)
             End If
 
 

@@ -11,6 +11,7 @@ Public Class DownloadTests
         Dim Finished = False, LastPercent = 0
         AddHandler Manager.OnDownloadFinished, Sub(s) Finished = True
         AddHandler Manager.OnProgress, Sub(s, f, p) LastPercent = p
+        File.WriteAllBytes(Path.Combine(Target.FullName, "Sample.library"), {}) ' left empty by an earlier run
         Manager.StartDownload(Files("App_4.2.0.exe", "Sample.library"), Target)
         WaitFor(Function() Finished)
 
@@ -37,6 +38,22 @@ Public Class DownloadTests
         Threading.Thread.Sleep(3000)
         Assert.False(Finished)
         Assert.Empty(Manager.DownloadedFiles)
+    End Sub
+
+    <Fact>
+    Public Sub Job8_ACancelDuringTheWaitAfterAFailedAttemptStartsNoOtherAttempt()
+        ' every attempt fails: the folder to download into is gone
+        Dim Target As New DirectoryInfo(Path.Combine(NewDir().FullName, "gone"))
+        Dim Manager As New TDownloadManager
+        Dim Progress = 0
+        AddHandler Manager.OnProgress, Sub(s, f, p) Progress += 1
+        Manager.StartDownload(Files("App_4.2.0.exe"), Target)
+        Threading.Thread.Sleep(1000)
+
+        Manager.CancelDownload()
+        Dim Later = Now.AddSeconds(6) ' past the 5 s wait before the next attempt
+        WaitFor(Function() Now > Later)
+        Assert.Equal(0, Progress)
     End Sub
 
 End Class

@@ -57,6 +57,7 @@ Public Class InnoInstaller
             ThisInstaller.CurrentTask.ErrorMessage = "The Installation could not be finalized. Setup Error-Code: " & P.ExitCode
             AbortInstallation = True
         End If
+        P.Dispose()
 
         RaiseEvent OnFinished(sender, e)
     End Sub
@@ -94,7 +95,7 @@ Public Class InnoInstaller
                     Dim ActionText As String = data(2)
                     Dim SubText As String = data(3)
                     ' For example, 3 of 12 gives 25.
-                    Me.Progress = (CurrentProgress / MaxProgress) * 100
+                    If MaxProgress <> 0 Then Me.Progress = (CurrentProgress / MaxProgress) * 100
                     Me.ActionText = ActionText
                     Me.SubActionText = SubText
                 End If

@@ -20,7 +20,7 @@ Public Class Installer
             P = New Process
             P.StartInfo.FileName = Filename.FullName
             ' The restart exit code must match the 20001 checked in OnExitProcess.
-            P.StartInfo.Arguments = "/VERYSILENT /NORESTART /RESTARTEXITCODE=20001 & /DIR=""" & InstallPath & """ /LOG=""" & SetupLogFile & """"
+            P.StartInfo.Arguments = "/VERYSILENT /NORESTART /RESTARTEXITCODE=20001 /DIR=""" & InstallPath & """ /LOG=""" & SetupLogFile & """"
             ' Without this, Exited is never raised.
             P.EnableRaisingEvents = True
             ' Exited fires on a thread-pool thread, so OnFinished handlers run off the UI thread.
@@ -48,6 +48,7 @@ Public Class Installer
             ThisInstaller.CurrentTask.ErrorMessage = "The Installation could not be finalized. Setup Error-Code: " & P.ExitCode
             AbortInstallation = True
         End If
+        P.Dispose()
 
         RaiseEvent OnFinished(sender, e)
     End Sub
@@ -66,7 +67,7 @@ Public Class Installer
             Dim StreamReader = New System.IO.StreamReader(fs)
             Dim s As String = StreamReader.ReadToEnd()
             s = s.Replace(vbNullChar, "")
-            If s.Length > 1 Then
+            If s.Length > 1 AndAlso s.IndexOf("#") >= 0 Then
                 ' Expected format "max;current;action;subaction#"; "200;50;Copy;a.dll#" gives 25.
                 s = s.Substring(0, s.IndexOf("#"))
                 Dim sa As String() = s.Split(";")
@@ -77,7 +78,7 @@ Public Class Installer
                     Integer.TryParse(sa(1), CurrentTick)
                     Dim CurrentAction = sa(2)
                     Dim CurrentSubAction = sa(3)
-                    Progress = (CurrentTick / MaxTick) * 100
+                    If MaxTick <> 0 Then Progress = (CurrentTick / MaxTick) * 100
                     ActionText = CurrentAction
                     SubActionText = CurrentSubAction
                 End If

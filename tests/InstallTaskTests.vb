@@ -26,6 +26,21 @@ Public Class InstallTaskTests
     End Sub
 
     <Fact>
+    Public Sub Job3_TheProgressOfASetupIsReadOnlyFromAnEndedLine()
+        Dim Folder = NewDir()
+        Dim Install As New Installer
+        Install.InstallSetup(New FileInfo(Path.Combine(Folder.FullName, "App.exe")), Folder.FullName)
+        Dim ProgressFile = Path.Combine(Folder.FullName, "progress.txt")
+        File.WriteAllText(ProgressFile, "200;50;Copy") ' the setup is still writing the line
+        Install.UpdateProgress()
+        Assert.Equal(0, Install.Progress)
+
+        File.WriteAllText(ProgressFile, "200;50;Copy;a.dll#")
+        Install.UpdateProgress()
+        Assert.Equal(25, Install.Progress)
+    End Sub
+
+    <Fact>
     Public Sub Job4_DownloadsTheNewerMainPackageAndTheLibrary()
         Dim Task = NewTask(String.Join("|", Pack(4, 2, "2026-10-01", "App_4.2.0.exe", 0, 0, 0),
                                              Pack(4, 1, "2026-06-01", "Beta_4.1.5.exe", 0, 1, 5),

@@ -180,6 +180,7 @@ Public Class InstallTask
                 If (Install.AbortInstallation) Then
                     Log.Add("Installation aborted by user!")
                     Me.FinishedWithError = True
+                    Exit For
                 End If
             End If
 

@@ -43,6 +43,7 @@ Public Class vInstallPath
             End If
             ThisInstaller.Raise_UpdateViewController()
         End If
+        oDlg.Dispose()
 
     End Sub
 
@@ -53,14 +54,21 @@ Public Class vInstallPath
         Dim nMinFreeSpace As Long = (1024L * 1024 * 1024 * 4)
         Dim oDriveInfo As DriveInfo
 
-        oDriveInfo = New System.IO.DriveInfo(folder.Root.FullName)
-        If (oDriveInfo.AvailableFreeSpace < nMinFreeSpace) Then
-            MessageBox.Show("Not enough disk space available! Depence requires at least 4GB free space.")
+        Try
+            oDriveInfo = New System.IO.DriveInfo(folder.Root.FullName)
+            If (oDriveInfo.AvailableFreeSpace < nMinFreeSpace) Then
+                MessageBox.Show("Not enough disk space available! Depence requires at least 4GB free space.")
+                Return False
+            End If
+        Catch ex As Exception
+            ' A network share without a drive letter, or a drive that is not ready.
+            MessageBox.Show(ex.Message)
             Return False
-        End If
+        End Try
 
         If (oDriveInfo.DriveType <> DriveType.Fixed) Then
             MessageBox.Show("Invalid path! Depence can be only installed on a local drive!")
+            Return False
         End If
 
         Return True

@@ -26,7 +26,7 @@ Public Class InstallTask
 
     Private TempDir As DirectoryInfo
     Public DoCancel As Boolean = False
-    Private ComponentFinshed As Boolean = False
+    Private ComponentFinished As Boolean = False
 
     Private FilesToInstall As New List(Of FileInfo)
 
@@ -157,7 +157,7 @@ Public Class InstallTask
 
         For C As Integer = 0 To FilesToInstall.Count - 1
             Me.Step_Text = "Install Component " & (C + 1)
-            ComponentFinshed = False
+            ComponentFinished = False
 
             Log.Add("Install File: " & FilesToInstall(C).FullName)
 
@@ -165,11 +165,11 @@ Public Class InstallTask
                 If (Not InstallLibrary(FilesToInstall(C))) Then
                     Me.FinishedWithError = True
                 End If
-                ComponentFinshed = True
+                ComponentFinished = True
             Else
                 Install.InstallSetup(FilesToInstall(C), InstallPath.FullName)
 
-                Do Until (ComponentFinshed)
+                Do Until (ComponentFinished)
                     Install.UpdateProgress()
                     Me.CurrentProgress = Install.Progress
                     Me.Progress_Text = Install.ActionText
@@ -192,7 +192,7 @@ Public Class InstallTask
 
     End Sub
     Private Sub InnoSetupFinished(Sender As Object, e As EventArgs)
-        ComponentFinshed = True
+        ComponentFinished = True
     End Sub
     Public Property AvailableUpdateVersion As String = ""
     Public Property UpdateFound As Boolean = False
@@ -215,7 +215,7 @@ Public Class InstallTask
         Dim packageList As String = LinetNat.GetDYFInfoList()
 
         If (packageList.Length > 0) Then
-            Dim PublisVersion As InstallTask.DownPackList = Nothing
+            Dim PublicVersion As InstallTask.DownPackList = Nothing
 
             Dim BetaVersion As InstallTask.DownPackList = Nothing
 
@@ -248,7 +248,7 @@ Public Class InstallTask
                             If (NewPack.IsBeta) Then
                                 BetaVersion = NewPack
                             Else
-                                PublisVersion = NewPack
+                                PublicVersion = NewPack
                             End If
                         End If
 
@@ -259,9 +259,9 @@ Public Class InstallTask
 
             Dim LatestUpdate As InstallTask.DownPackList = Nothing
 
-            If (PublisVersion IsNot Nothing) Then
-                LatestUpdate = PublisVersion
-                If (BetaVersion IsNot Nothing AndAlso IsNewer(BetaVersion.UpdateV, BetaVersion.BetaV, PublisVersion.UpdateV, PublisVersion.BetaV, BetaVersion.BuildDate, PublisVersion.BuildDate)) Then
+            If (PublicVersion IsNot Nothing) Then
+                LatestUpdate = PublicVersion
+                If (BetaVersion IsNot Nothing AndAlso IsNewer(BetaVersion.UpdateV, BetaVersion.BetaV, PublicVersion.UpdateV, PublicVersion.BetaV, BetaVersion.BuildDate, PublicVersion.BuildDate)) Then
                     LatestUpdate = BetaVersion
                 End If
             End If
@@ -321,7 +321,7 @@ Public Class InstallTask
             Log.Add("GetDYFInfoList: " & packageList)
 
             If (packageList.Length > 0) Then
-                Dim PublisVersion As InstallTask.DownPackList = Nothing
+                Dim PublicVersion As InstallTask.DownPackList = Nothing
 
                 Dim BetaVersion As InstallTask.DownPackList = Nothing
 
@@ -360,7 +360,7 @@ Public Class InstallTask
                             ElseIf (NewPack.IsBeta) Then
                                 BetaVersion = NewPack
                             Else
-                                PublisVersion = NewPack
+                                PublicVersion = NewPack
                             End If
 
                         End If
@@ -368,9 +368,9 @@ Public Class InstallTask
                 Next
                 Dim LatestInstall As InstallTask.DownPackList = Nothing
 
-                If (PublisVersion IsNot Nothing) Then
-                    LatestInstall = PublisVersion
-                    If (BetaVersion IsNot Nothing AndAlso BetaVersion.UpdateV >= PublisVersion.UpdateV AndAlso BetaVersion.BetaV > PublisVersion.BetaV) Then
+                If (PublicVersion IsNot Nothing) Then
+                    LatestInstall = PublicVersion
+                    If (BetaVersion IsNot Nothing AndAlso BetaVersion.UpdateV >= PublicVersion.UpdateV AndAlso BetaVersion.BetaV > PublicVersion.BetaV) Then
                         LatestInstall = BetaVersion
                     End If
                 End If

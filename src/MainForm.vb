@@ -19,7 +19,7 @@ Public Class MainForm
         Controls.AddRange({NextButton, CloseButton})
 
         AddHandler ThisInstaller.GoNextView, AddressOf OnGoNextView
-        AddHandler ThisInstaller.UpdateViewContoller, AddressOf RefreshButton
+        AddHandler ThisInstaller.UpdateViewController, AddressOf RefreshButton
         AddHandler ThisInstaller.InstallFinished, AddressOf OnInstallFinished
         ShowPage(ThisInstaller.CurrentTask.CurrentPage())
     End Sub
@@ -76,7 +76,7 @@ Public Class MainForm
     Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
         ThisInstaller.CurrentTask.DoCancel = True ' stops a running download
         RemoveHandler ThisInstaller.GoNextView, AddressOf OnGoNextView
-        RemoveHandler ThisInstaller.UpdateViewContoller, AddressOf RefreshButton
+        RemoveHandler ThisInstaller.UpdateViewController, AddressOf RefreshButton
         RemoveHandler ThisInstaller.InstallFinished, AddressOf OnInstallFinished
         MyBase.OnFormClosing(e)
     End Sub

@@ -21,7 +21,7 @@ Public Class TFileDownloader
     Dim file_size As Long = 0
     Dim support_ranges As Boolean = False
 
-    Dim DoCancle As Boolean = False
+    Dim DoCancel As Boolean = False
 
     Dim Sync As SynchronizationContext
 
@@ -50,7 +50,7 @@ Public Class TFileDownloader
     End Sub
 
     Public Sub CancelDownload()
-        Me.DoCancle = True
+        Me.DoCancel = True
     End Sub
 
 
@@ -145,7 +145,7 @@ Public Class TFileDownloader
     ''' A cancel during the failed attempt or the wait before this ends the download here.
     ''' </summary>
     Private Sub Retry()
-        If DoCancle Then Exit Sub
+        If DoCancel Then Exit Sub
         Log.Add("Retry - after 5sek...")
         Thread.Sleep(100)
 
@@ -223,7 +223,7 @@ Public Class TFileDownloader
                     Exit Try
                 End If
 
-            Loop While Not Me.DoCancle
+            Loop While Not Me.DoCancel
 
             Log.Add("Was Canceled")
 
@@ -265,7 +265,7 @@ Public Class TFileDownloader
 
         ' Runs after Finally has closed the file stream, so the delete is not blocked by an open
         ' handle.
-        If DoCancle Then
+        If DoCancel Then
             Log.Add("Delete file after cancel...")
             Me.TargetFile.Refresh()
             If Me.TargetFile.Exists Then

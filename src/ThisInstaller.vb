@@ -1,7 +1,7 @@
 Public Class ThisInstaller
 
     Public Shared CurrentTask As InstallTask
-    Public Shared Event UpdateViewContoller()
+    Public Shared Event UpdateViewController()
     Public Shared Event GoNextView()
 
     Public Shared Event InstallFinished()
@@ -12,6 +12,6 @@ Public Class ThisInstaller
         RaiseEvent InstallFinished()
     End Sub
     Public Shared Sub Raise_UpdateViewController()
-        RaiseEvent UpdateViewContoller()
+        RaiseEvent UpdateViewController()
     End Sub
 End Class

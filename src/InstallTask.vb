@@ -35,7 +35,7 @@ Public Class InstallTask
     Private DownloadManager As TDownloadManager
 
 
-    Private Class DownPackList
+    Private Class DownPackInfo
         Public PackDesc As String
         Public PackLink As String
 
@@ -206,7 +206,7 @@ Public Class InstallTask
         Dim AppFile As New FileInfo(MainAppPath)
         Dim fileVer As FileVersionInfo = FileVersionInfo.GetVersionInfo(AppFile.FullName)
 
-        Dim Majorversion = fileVer.FileMinorPart
+        Dim MinorVersion = fileVer.FileMinorPart
         Dim ReleaseBuild As Integer = fileVer.FileBuildPart
 
         Me.CurrentBuildDate = AppFile.LastWriteTime
@@ -215,9 +215,9 @@ Public Class InstallTask
         Dim packageList As String = LinetNat.GetDYFInfoList()
 
         If (packageList.Length > 0) Then
-            Dim PublicVersion As InstallTask.DownPackList = Nothing
+            Dim PublicVersion As DownPackInfo = Nothing
 
-            Dim BetaVersion As InstallTask.DownPackList = Nothing
+            Dim BetaVersion As DownPackInfo = Nothing
 
             Dim packets = packageList.Split("|")
             For Each pac In packets
@@ -234,7 +234,7 @@ Public Class InstallTask
                     Dim packbeta = dets(7)
                     Dim packbetav = dets(8)
 
-                    Dim NewPack As New InstallTask.DownPackList
+                    Dim NewPack As New DownPackInfo
                     NewPack.PackDesc = packdesc
                     NewPack.PackLink = packlink
                     NewPack.BuildDate = DateTime.Parse(packdate, System.Globalization.CultureInfo.InvariantCulture)
@@ -257,7 +257,7 @@ Public Class InstallTask
                 End If
             Next
 
-            Dim LatestUpdate As InstallTask.DownPackList = Nothing
+            Dim LatestUpdate As DownPackInfo = Nothing
 
             If (PublicVersion IsNot Nothing) Then
                 LatestUpdate = PublicVersion
@@ -266,7 +266,7 @@ Public Class InstallTask
                 End If
             End If
 
-            If (LatestUpdate IsNot Nothing AndAlso IsNewer(LatestUpdate.UpdateV, LatestUpdate.BetaV, Majorversion, ReleaseBuild, LatestUpdate.BuildDate, CurrentBuildDate)) Then
+            If (LatestUpdate IsNot Nothing AndAlso IsNewer(LatestUpdate.UpdateV, LatestUpdate.BetaV, MinorVersion, ReleaseBuild, LatestUpdate.BuildDate, CurrentBuildDate)) Then
                 Dim FileToDownload As New DownloadFileInfo
                 FileToDownload.Link = LatestUpdate.PackLink
                 FileToDownload.Name = LatestUpdate.PackDesc
@@ -321,9 +321,9 @@ Public Class InstallTask
             Log.Add("GetDYFInfoList: " & packageList)
 
             If (packageList.Length > 0) Then
-                Dim PublicVersion As InstallTask.DownPackList = Nothing
+                Dim PublicVersion As DownPackInfo = Nothing
 
-                Dim BetaVersion As InstallTask.DownPackList = Nothing
+                Dim BetaVersion As DownPackInfo = Nothing
 
                 Dim packets = packageList.Split("|")
                 For Each pac In packets
@@ -341,7 +341,7 @@ Public Class InstallTask
                         Dim packbetav = dets(8)
 
 
-                        Dim NewPack As New InstallTask.DownPackList
+                        Dim NewPack As New DownPackInfo
                         NewPack.PackDesc = packdesc
                         NewPack.PackLink = packlink
 
@@ -366,7 +366,7 @@ Public Class InstallTask
                         End If
                     End If
                 Next
-                Dim LatestInstall As InstallTask.DownPackList = Nothing
+                Dim LatestInstall As DownPackInfo = Nothing
 
                 If (PublicVersion IsNot Nothing) Then
                     LatestInstall = PublicVersion

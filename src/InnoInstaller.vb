@@ -51,7 +51,7 @@ Public Class InnoInstaller
 
         ' 20001 is the restart code passed in the arguments, so it counts as success with a
         ' restart pending, not as an error.
-        If P.ExitCode = "20001" Then
+        If P.ExitCode = 20001 Then
             ThisInstaller.CurrentTask.NeedRestart = True
         ElseIf P.ExitCode <> 0 Then 'ERROR-MESSAGE
             ThisInstaller.CurrentTask.ErrorMessage = "The Installation could not be finalized. Setup Error-Code: " & P.ExitCode

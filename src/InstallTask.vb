@@ -109,7 +109,7 @@ Public Class InstallTask
     Private Sub OnZipExtract(Sender As Object, e As ExtractProgressEventArgs)
 
         If (e.EntriesTotal > 0) Then
-            Me.CurrentProgress = CSng(((CDbl(e.EntriesExtracted) / CDbl(e.EntriesTotal)) * 100.0))
+            Me.CurrentProgress = CSng(e.EntriesExtracted / e.EntriesTotal * 100.0)
             Me.Step_Text = "Install Depence"
             Me.Progress_Text = "Extracting Library..."
             Me.Progress_Sub_Text = e.CurrentEntry.FileName
@@ -446,7 +446,7 @@ Public Class InstallTask
     Private DownloadError As Boolean = False
 
     Public Sub OnDownloadProgress(Sender As Object, CurrFile As DownloadFileInfo, TotalPercent As Integer)
-        Me.CurrentProgress = CInt(TotalPercent)
+        Me.CurrentProgress = TotalPercent
         Me.Step_Text = "Download Depence"
         Me.Progress_Text = "Package: " & CurrFile.Name
         Me.Progress_Sub_Text = Me.DownloadManager.SpeedString

@@ -42,7 +42,7 @@ Public Class Installer
             pf.Refresh()
         End If
         ' 20001 means success with a pending restart; any other nonzero code is a failure.
-        If P.ExitCode = "20001" Then
+        If P.ExitCode = 20001 Then
             ThisInstaller.CurrentTask.NeedRestart = True
         ElseIf P.ExitCode <> 0 Then
             ThisInstaller.CurrentTask.ErrorMessage = "The Installation could not be finalized. Setup Error-Code: " & P.ExitCode

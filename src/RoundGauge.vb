@@ -55,8 +55,8 @@ Partial Public Class RoundGauge
 
 
             Dim sf As New StringFormat : sf.LineAlignment = StringAlignment.Near : sf.Alignment = StringAlignment.Far
-            gx.DrawString(CInt(Value * 100), ValueFont, New SolidBrush(Me.ForeColor), New PointF(rc.Left + (rc.Width / 2) + 30 + 0, rc.Top + (rc.Height / 2) - 50), sf)
-            gx.DrawString("%", New Font("Segoe UI", 20, FontStyle.Regular), New SolidBrush(Me.ForeColor), New PointF(rc.Left + (rc.Width / 2) + 50 + 0, rc.Top + (rc.Height / 2) - 12), sf)
+            gx.DrawString(CInt(Value * 100), ValueFont, New SolidBrush(Me.ForeColor), New PointF(rc.Left + (rc.Width / 2) + 30, rc.Top + (rc.Height / 2) - 50), sf)
+            gx.DrawString("%", New Font("Segoe UI", 20, FontStyle.Regular), New SolidBrush(Me.ForeColor), New PointF(rc.Left + (rc.Width / 2) + 50, rc.Top + (rc.Height / 2) - 12), sf)
         End If
 
     End Sub

@@ -1,4 +1,4 @@
-Imports System.Io
+Imports System.IO
 Imports System.Threading
 Imports System.Net
 
@@ -182,7 +182,7 @@ Public Class TFileDownloader
             ' A read that stalls for 5 s throws, and that leads to a retry.
             responseStream.ReadTimeout = 5000
 
-            Dim Buffer(BufferSize - 1) As [Byte]
+            Dim Buffer(BufferSize - 1) As Byte
             Dim Length As Integer = 0
 
             Me.TargetFile.Refresh()

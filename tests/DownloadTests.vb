@@ -24,7 +24,7 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
-    Public Sub Job8_CancelStopsTheDownloadAndDeletesThePartialFile()
+    Public Sub CancelStopsTheDownloadAndDeletesThePartialFile()
         Dim Target = NewDir()
         Dim Manager As New TDownloadManager
         Dim Finished = False
@@ -41,7 +41,7 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
-    Public Sub Job8_ACancelDuringTheWaitAfterAFailedAttemptStartsNoOtherAttempt()
+    Public Sub ACancelDuringTheWaitAfterAFailedAttemptStartsNoOtherAttempt()
         ' every attempt fails: the folder to download into is gone
         Dim Target As New DirectoryInfo(Path.Combine(NewDir().FullName, "gone"))
         Dim Manager As New TDownloadManager

@@ -10,7 +10,7 @@ Public Class InstallTaskTests
     End Function
 
     <Fact>
-    Public Sub Job3_InstallsThePackagesBesideTheProgram_AndLogsIt()
+    Public Sub InstallsThePackagesBesideTheProgram_AndLogsIt()
         Dim InstallLog = NewDir()
         Log.Init(InstallLog.FullName)
         Dim Task = NewTask(Nothing, "App_4.2.0.exe", "Sample.library")
@@ -20,13 +20,13 @@ Public Class InstallTaskTests
         Assert.True(File.Exists(Path.Combine(Task.InstallPath.FullName, "App_4.2.0.exe")))
         Assert.Equal(Path.Combine(Task.InstallPath.FullName, "AppData", "FactoryLibrary"), LibraryFolder())
         Assert.True(File.Exists(Path.Combine(LibraryFolder(), "Sample", "Fixture.txt")))
-        ' Job 9: the install log, and the setup's own log through /LOG
+        ' The install log, and the setup's own log through /LOG
         Assert.Contains("Install Setup: ", File.ReadAllText(Path.Combine(InstallLog.FullName, "DepenceInstall.log")))
         Assert.Contains("/DIR=" & Task.InstallPath.FullName, File.ReadAllText(Path.Combine(Application.StartupPath, "PackageLogFile_App_4.2.0.exe.log")))
     End Sub
 
     <Fact>
-    Public Sub Job3_TheProgressOfASetupIsReadOnlyFromAnEndedLine()
+    Public Sub TheProgressOfASetupIsReadOnlyFromAnEndedLine()
         Dim Folder = NewDir()
         Dim Install As New Installer
         Install.InstallSetup(New FileInfo(Path.Combine(Folder.FullName, "App.exe")), Folder.FullName)
@@ -41,7 +41,7 @@ Public Class InstallTaskTests
     End Sub
 
     <Fact>
-    Public Sub Job4_DownloadsTheNewerMainPackageAndTheLibrary()
+    Public Sub DownloadsTheNewerMainPackageAndTheLibrary()
         Dim Task = NewTask(String.Join("|", Pack(4, 2, "2026-10-01", "App_4.2.0.exe", 0, 0, 0),
                                              Pack(4, 1, "2026-06-01", "Beta_4.1.5.exe", 0, 1, 5),
                                              Pack(4, 2, "2026-10-01", "Sample.library", 1, 0, 0)))
@@ -54,7 +54,7 @@ Public Class InstallTaskTests
     End Sub
 
     <Fact>
-    Public Sub Job6_EachFailureEndsWithItsMessage()
+    Public Sub EachFailureEndsWithItsMessage()
         ' a setup that fails: it can't install into a folder that is a file
         Dim Task = NewTask(Nothing, "App_4.2.0.exe")
         Dim Blocked = Path.Combine(NewDir().FullName, "file")

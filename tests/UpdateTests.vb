@@ -13,7 +13,7 @@ Public Class UpdateTests
     End Function
 
     <Fact>
-    Public Sub Job5_AnOlderCopyGetsTheNewerPublicPackage()
+    Public Sub AnOlderCopyGetsTheNewerPublicPackage()
         Dim Exe = Installed(New Date(2026, 1, 1))
         Dim Task = NewTask({Exe})
 
@@ -26,7 +26,7 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
-    Public Sub Job5_ACopyAsNewAsTheListEndsOnNoUpdateFound()
+    Public Sub ACopyAsNewAsTheListEndsOnNoUpdateFound()
         Dim Task = NewTask({Installed(New Date(2026, 10, 1))})
 
         Assert.False(Task.UpdateFound)

@@ -22,7 +22,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Job1_OpensOnTheFolderPage_AndAFailedInstallLeadsToTheErrorPage()
+    Public Sub OpensOnTheFolderPage_AndAFailedInstallLeadsToTheErrorPage()
         Dim Task = NewTask("")
         Using Window As New MainForm
             Window.Show()
@@ -41,7 +41,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Job2_TheFolderChosenInTheDialogBecomesTheInstallPath()
+    Public Sub TheFolderChosenInTheDialogBecomesTheInstallPath()
         Dim Task = NewTask("")
         Dim Before = Task.InstallPath
         Using Window As New MainForm
@@ -70,7 +70,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Job3_AFinishedInstallLeadsToTheFinishPage()
+    Public Sub AFinishedInstallLeadsToTheFinishPage()
         Dim Task = NewTask(Nothing, "App_4.2.0.exe")
         Using Window As New MainForm
             Window.Show()
@@ -83,7 +83,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Job8_ClosingTheWindowCancelsTheDownload()
+    Public Sub ClosingTheWindowCancelsTheDownload()
         Dim Task = NewTask(Pack(4, 2, "2026-10-01", "App_4.2.0.exe", 0, 0, 0))
         Using Window As New MainForm
             Window.Show()
